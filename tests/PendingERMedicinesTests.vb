@@ -63,7 +63,7 @@ Public Class PendingERMedicinesTests
     <InlineData("1002", "ShowError('Error','You cannot enter future date');", "ctl00$chkchecked=on", "ctl00$txtGivenTime=01/01/2099 10:00 AM")>
     <InlineData("1002", "ShowError('Error','Failed to save ER given medication.');", "ctl00$chkchecked=on", "ctl00$txtGivenTime=5/12/2025 20:15")>
     <InlineData("1002", "ShowError('Warning','Select atleast one data to save');")>
-    <InlineData("1003", "ShowError('Warning','There is no data to save');", "ctl00$chkchecked=on")>
+    <InlineData("1003", "ShowError('Warning','There is no data to save');")>
     Public Sub Save_RefusedRows_ShowErrorAndSaveNothing(ByVal visit As String, ByVal expected As String, ByVal ParamArray changes() As String)
         Dim html As String = Open(visit)
         Assert.Contains(expected, Save(html, changes))
