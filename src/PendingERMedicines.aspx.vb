@@ -103,17 +103,17 @@ Partial Public Class CareDesk_PendingERMedicines
                     objERMedicationDto.OpnKey = objDto.OpnKey
                     objERMedicationDto.USCode = CType(Session("UserCode"), String)
                     objERMedicationDto.SlNo = CType(DirectCast(.Items(iCount).FindControl("hidItemSlno"), HtmlControls.HtmlInputHidden).Value, Long)
-                    If CType(DirectCast(.Items(iCount).FindControl("txtGivenTime"), HtmlControls.HtmlInputText).Value, String) <> "" Then
+                    If DirectCast(.Items(iCount).FindControl("txtGivenTime"), HtmlControls.HtmlInputText).Value <> "" Then
                         If DirectCast(.Items(iCount).FindControl("chkchecked"), HtmlControls.HtmlInputCheckBox).Checked = False Then
                             objGenfunction.RunScript(Me, "ShowError('Error','Should be checked before enter given time');", False)
-                            CType(DirectCast(.Items(iCount).FindControl("chkchecked"), HtmlControls.HtmlInputCheckBox), Control).Focus()
+                            DirectCast(.Items(iCount).FindControl("chkchecked"), HtmlControls.HtmlInputCheckBox).Focus()
                             Exit Sub
                         End If
-                        objGenfunction.ConvertToDate(CType(DirectCast(.Items(iCount).FindControl("txtGivenTime"), HtmlControls.HtmlInputText).Value, String), objERMedicationDto.GivenTime, "dd/MM/yyyy hh:mm tt")
+                        objGenfunction.ConvertToDate(DirectCast(.Items(iCount).FindControl("txtGivenTime"), HtmlControls.HtmlInputText).Value, objERMedicationDto.GivenTime, "dd/MM/yyyy hh:mm tt")
 
                         If (objERMedicationDto.GivenTime > Date.Now) Then
                             objGenfunction.RunScript(Me, "ShowError('Error','You cannot enter future date');", False)
-                            CType(DirectCast(.Items(iCount).FindControl("txtGivenTime"), HtmlControls.HtmlInputText), Control).Focus()
+                            DirectCast(.Items(iCount).FindControl("txtGivenTime"), HtmlControls.HtmlInputText).Focus()
                             Exit Sub
                         End If
 
@@ -172,10 +172,10 @@ Partial Public Class CareDesk_PendingERMedicines
 
 
             If e.Item.ItemType = ListItemType.Item Or e.Item.ItemType = ListItemType.AlternatingItem Then
-                If Not String.IsNullOrEmpty(CType(DirectCast(e.Item.FindControl("hidGivenBY"), HtmlControls.HtmlInputHidden).Value, String)) Then
-                    DirectCast(e.Item.FindControl("txtGivenTime"), HtmlControls.HtmlInputText).Value = CType(DirectCast(e.Item.FindControl("hidGivenTime"), HtmlControls.HtmlInputHidden).Value, String)
+                If Not String.IsNullOrEmpty(DirectCast(e.Item.FindControl("hidGivenBY"), HtmlControls.HtmlInputHidden).Value) Then
+                    DirectCast(e.Item.FindControl("txtGivenTime"), HtmlControls.HtmlInputText).Value = DirectCast(e.Item.FindControl("hidGivenTime"), HtmlControls.HtmlInputHidden).Value
                 End If
-                If Not String.IsNullOrEmpty(CType(DirectCast(e.Item.FindControl("hidChecked"), HtmlControls.HtmlInputHidden).Value, String)) Then
+                If Not String.IsNullOrEmpty(DirectCast(e.Item.FindControl("hidChecked"), HtmlControls.HtmlInputHidden).Value) Then
                     DirectCast(e.Item.FindControl("chkchecked"), HtmlControls.HtmlInputCheckBox).Checked = True
                 End If
 
@@ -197,11 +197,11 @@ Partial Public Class CareDesk_PendingERMedicines
             If e.Item.ItemType = ListItemType.Item Or e.Item.ItemType = ListItemType.AlternatingItem Then
                 Dim objUserProfileBLL As New UserProfileBLL
                 Dim dtDataTable As New DataTable
-                If Not String.IsNullOrEmpty(CType(DirectCast(e.Item.FindControl("hidGivenBY"), HtmlControls.HtmlInputHidden).Value, String)) Then
-                    dtDataTable = objUserProfileBLL.GetDatatable("A.US_CODE ='" + CType(DirectCast(e.Item.FindControl("hidGivenBY"), HtmlControls.HtmlInputHidden).Value, String).Replace("'", "''") + "'")
-                    DirectCast(e.Item.FindControl("lblGivenBy"), Label).Text = CType(dtDataTable.Rows(0)("UserShortName").ToString, String)
+                If Not String.IsNullOrEmpty(DirectCast(e.Item.FindControl("hidGivenBY"), HtmlControls.HtmlInputHidden).Value) Then
+                    dtDataTable = objUserProfileBLL.GetDatatable("A.US_CODE ='" + DirectCast(e.Item.FindControl("hidGivenBY"), HtmlControls.HtmlInputHidden).Value.Replace("'", "''") + "'")
+                    DirectCast(e.Item.FindControl("lblGivenBy"), Label).Text = dtDataTable.Rows(0)("UserShortName").ToString
                 End If
-                If Not String.IsNullOrEmpty(CType(DirectCast(e.Item.FindControl("hidChecked"), HtmlControls.HtmlInputHidden).Value, String)) Then
+                If Not String.IsNullOrEmpty(DirectCast(e.Item.FindControl("hidChecked"), HtmlControls.HtmlInputHidden).Value) Then
                 End If
 
             End If
