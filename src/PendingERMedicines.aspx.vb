@@ -27,7 +27,6 @@ Partial Public Class CareDesk_PendingERMedicines
     ''' <remarks></remarks>
     Public Sub LoadMedication()
 
-        Dim strFactors As String = ""
         Dim dtERDataTable As Data.DataTable
 
         Dim objPrescriptionBLL As New PrescriptionBLL
@@ -73,8 +72,7 @@ Partial Public Class CareDesk_PendingERMedicines
     ''' <remarks></remarks>
     Protected Sub btSave_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btSave.Click
 
-        Dim dtDataTable As New DataTable
-        Dim objERMedicationDto As New ERMedicationDto
+        Dim objERMedicationDto As ERMedicationDto
         Dim objERMedicationViewList As List(Of ERMedicationDto)
         Dim objPrescriptionBLL As New PrescriptionBLL
         Dim hasValueToSave As Boolean = False
@@ -196,7 +194,7 @@ Partial Public Class CareDesk_PendingERMedicines
 
             If e.Item.ItemType = ListItemType.Item Or e.Item.ItemType = ListItemType.AlternatingItem Then
                 Dim objUserProfileBLL As New UserProfileBLL
-                Dim dtDataTable As New DataTable
+                Dim dtDataTable As DataTable
                 If Not String.IsNullOrEmpty(DirectCast(e.Item.FindControl("hidGivenBY"), HtmlControls.HtmlInputHidden).Value) Then
                     dtDataTable = objUserProfileBLL.GetDatatable("A.US_CODE ='" + DirectCast(e.Item.FindControl("hidGivenBY"), HtmlControls.HtmlInputHidden).Value.Replace("'", "''") + "'")
                     DirectCast(e.Item.FindControl("lblGivenBy"), Label).Text = dtDataTable.Rows(0)("UserShortName").ToString
